@@ -21,8 +21,8 @@ Public Module Meldung
 	Public Sub Info2Benutzer(nr As Integer, meldung As String,
 						Optional ergänzend As String = "")
 		Dim s1 As String = Form1.t4f.GetText("msg" & nr, meldung)
-		If ergänzend.Length > 0 Then meldung &= " => " & ergänzend
-		Form1.Info1.Text &= meldung & vbNewLine
+		If ergänzend.Length > 0 Then s1 &= " => " & ergänzend
+		Form1.Info1.Text &= s1 & vbNewLine
 		Form1.Info1.Update()
 	End Sub
 	Public Function Info2String(nr As Integer, meldung As String) As String
