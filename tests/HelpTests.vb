@@ -5,7 +5,6 @@ Imports Xunit
 
 ' J4 and Tool4Form's rules (L1 to L4), with the browser stand-in stubs/bin/chrome.exe on PATH.
 Public Class HelpTests
-	Private Shared ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
 	Private Const Log As String = "/tmp/chrome.exe.log"
 
 	' Waits for the browser stand-in to log that line.

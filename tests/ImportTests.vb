@@ -8,7 +8,6 @@ Imports Xunit
 
 ' J2 and J3 against the SQL Server stand-in (stubs/sqlserver/start.sh) and the shipped test list.
 Public Class ImportTests
-	Private Shared ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
 	Private Shared ReadOnly List As String = Path.Combine(Dir, "data", "Medikamentenliste-de.xlsx")
 	Private Shared ReadOnly Conn As String = New Tool4Param.Tool4Param(Dir, "BAGMED2TAB").GetParam("sqlconn", "")
 

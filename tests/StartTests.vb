@@ -2,9 +2,13 @@ Imports System.IO
 Imports BAGMED2TAB
 Imports Xunit
 
+' The test output folder: the shipped .tab, .par and .pdf, the test list and the example's .tab.
+Friend Module TestFolder
+	Friend ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
+End Module
+
 ' J1 and the rules under it: the .tab's texts on Form1, BTree1's lookup, Tool4Param.
 Public Class StartTests
-	Private Shared ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
 
 	<Fact>
 	Public Sub StartPutsTheTabTextsOnForm1()
