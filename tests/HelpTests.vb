@@ -51,6 +51,8 @@ Public Class HelpTests
 	<Fact>
 	Public Sub Text2FormSetsHeadersMenusAndTooltipsButNotBehindTextOff()
 		Dim f As New Global.Example.Form7
+		' An old DataGrid beside them is left as it is.
+		f.Controls.Add(New DataGrid With {.Name = "Old"})
 		Dim t4f As New Tool4Form.Tool4Form(Dir, "Example")
 		t4f.Text2Form(f, f.Tip)
 		Assert.Equal("Beispiel", f.Text)

@@ -216,9 +216,9 @@ Public Class Tool4Form
         For Each ctl In frm.Controls
             Select Case ctl.GetType.Name
                 ' Grids and list views only get their headers set. Their child controls are not
-                ' walked.
+                ' walked. An old DataGrid has no DataGridView columns and is left as it is.
                 Case "DataGridView", "DataGrid"
-                    LoadGridViewHeader(frm, ctl, tip)
+                    If TypeOf ctl Is DataGridView Then LoadGridViewHeader(frm, ctl, tip)
                 Case "ListView"
                     LoadListViewHeader(frm, ctl, tip)
                 Case Else
