@@ -34,6 +34,10 @@ Public Class HelpTests
 		Dim t4f As New Tool4Form.Tool4Form(Dir, "Msgs")
 		Assert.Equal("a und &12, b" & vbCrLf & "&3=c", t4f.GetMsg("m", "a", "b", "c"))
 		Assert.Equal("&1 und &12, b", t4f.GetMsg("m", "", "b"))
+		' A value that holds its own placeholder goes in once.
+		Dim msg As Task(Of String) = Task.Run(Function() t4f.GetMsg("m", "Liste&1.xlsx", "b"))
+		Assert.True(msg.Wait(5000))
+		Assert.Equal("Liste&1.xlsx und &12, b", msg.Result)
 	End Sub
 
 	<Theory>

@@ -189,6 +189,8 @@ Public Class Tool4Form
             If i + f.Length <> msg.Length Then If IsNumeric(msg.Substring(i + f.Length, 1)) Then Exit Sub
             msg = msg.Remove(i, f.Length)
             msg = msg.Insert(i, par)
+            ' The scan goes on behind the inserted value, so a value holding f is not filled again.
+            i += par.Length - f.Length
             ok = True
         Catch ex As Exception
             MsgBox("Par2Msg=" & par & vbCrLf & "ex=" & ex.Message)
