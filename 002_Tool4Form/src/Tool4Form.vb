@@ -366,7 +366,7 @@ Public Class Tool4Form
         Try
             text = p(0)
             For Each w In p
-                If w.Length > 0 Then If RSTR(text, Len(vbCrLf)) = vbCrLf Then w = LSTR(text, Len(text) - Len(vbCrLf))
+                If w.Length > 0 Then If RSTR(text, Len(vbCrLf)) = vbCrLf Then text = LSTR(text, Len(text) - Len(vbCrLf))
             Next
             ' Only the second segment can become the tooltip. The first later segment that starts
             ' with § or ! or holds a number becomes help and ends the scan. An empty segment also
