@@ -518,8 +518,8 @@ Public Class Tool4Form
         Dim proc As Process
 
         Try
-            ' The calling form is minimized first. It is restored only when waited for and the
-            ' process ran longer than a second. Without wait it stays minimized.
+            ' The calling form is minimized first. It is restored when waited for and the process
+            ' ran longer than a second, or when the start fails. Otherwise it stays minimized.
             frm.WindowState = FormWindowState.Minimized
             If param.Length = 0 Then
                 proc = Process.Start(start)
@@ -532,6 +532,8 @@ Public Class Tool4Form
             proc.WaitForExit()
             If DateDiff(DateInterval.Second, proc.StartTime, proc.ExitTime) > 1 Then frm.WindowState = FormWindowState.Normal
         Catch ex As Exception
+            frm.WindowState = FormWindowState.Normal
+            MsgBox(ex.Message, MsgBoxStyle.Critical, start)
         End Try
     End Sub
 
