@@ -94,6 +94,8 @@ Public Class Form1
 	Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 		Button1.BackColor = System.Drawing.SystemColors.ActiveCaption
 		mpbn = 0
+		' Each run counts and keeps its error file anew.
+		xlsread = 0 : xlserr = 0 : sqlerr = 0 : sqlwri = 0
 		ProgressBar1.Visible = True
 		Info1.Text &= errfile & vbNewLine
 		' Fetched once per run, then advanced per valid row in XSL2SQL.
