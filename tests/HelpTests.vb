@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports BAGMED2TAB
 Imports Xunit
 
-' J4 and Tool4Form's rules (L1 to L4), with the browser stand-in stubs/bin/chrome.exe on PATH.
+' F1 and Tool4Form's rules, with the browser stand-in stubs/bin/chrome.exe on PATH.
 Public Class HelpTests
 	Private Const Log As String = "/tmp/chrome.exe.log"
 

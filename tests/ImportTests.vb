@@ -6,7 +6,8 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' J2 and J3 against the SQL Server stand-in (stubs/sqlserver/start.sh) and the shipped test list.
+' Choosing the list and Start against the SQL Server stand-in (stubs/sqlserver/start.sh) and the
+' shipped test list.
 Public Class ImportTests
 	Private Shared ReadOnly List As String = Path.Combine(Dir, "data", "Medikamentenliste-de.xlsx")
 	Private Shared ReadOnly Conn As String = New Tool4Param.Tool4Param(Dir, "BAGMED2TAB").GetParam("sqlconn", "")

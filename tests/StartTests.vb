@@ -7,7 +7,7 @@ Friend Module TestFolder
 	Friend ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
 End Module
 
-' J1 and the rules under it: the .tab's texts on Form1, BTree1's lookup, Tool4Param.
+' Start and the rules under it: the .tab's texts on Form1, BTree1's lookup, Tool4Param.
 Public Class StartTests
 
 	<Fact>
