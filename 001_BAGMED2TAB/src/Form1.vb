@@ -6,7 +6,7 @@ Imports Tools.Various
 Public Class Form1
 	Public ado As New ADO2NET.ADO2NET
 	''' <summary>
-	''' Open INSERT prefix; XSL2SQL appends the values and the closing parenthesis.
+	''' Open INSERT prefix; XLS2SQL appends the values and the closing parenthesis.
 	''' </summary>
 	Public sql1 As String = "INSERT INTO T_MedicamentList ([TID], [Medicament], [External]) VALUES("
 	Public tid As Long = 0
@@ -98,9 +98,9 @@ Public Class Form1
 		xlsread = 0 : xlserr = 0 : sqlerr = 0 : sqlwri = 0
 		ProgressBar1.Visible = True
 		Info1.Text &= errfile & vbNewLine
-		' Fetched once per run, then advanced per valid row in XSL2SQL.
+		' Fetched once per run, then advanced per valid row in XLS2SQL.
 		tid = GetTID()
-		ReadAllXSL(xlsfile, sheet(language))
+		ReadAllXLS(xlsfile, sheet(language))
 		swerr.Close()
 		Info1.Text &= "xlsread=" & xlsread & vbNewLine
 		Info1.Text &= "xlserror=" & xlserr & vbNewLine
@@ -141,7 +141,7 @@ Public Class Form1
 		End Using
 		Return schemaTable
 	End Function
-	Private Sub ReadAllXSL(datei As String, blatt As String)
+	Private Sub ReadAllXLS(datei As String, blatt As String)
 		Dim dbtab As DataTable = GetSchemaTable(oledb)
 		System.IO.File.Delete(errfile)
 		swerr = New StreamWriter(errfile, False, enc)
@@ -178,7 +178,7 @@ Public Class Form1
 					tgt = reader.GetValue(index(4)).ToString.Trim
 					If Swissmedic(tgt) Then
 						' write in sql
-						XSL2SQL(src, tgt)
+						XLS2SQL(src, tgt)
 					Else
 						' Rows rejected here are not inserted and do not advance tid.
 						swerr.WriteLine(src & " #" & tgt)
@@ -211,7 +211,7 @@ Public Class Form1
 		End If
 	End Function
 	'External--------------------------------------------------------------------------------------------------------------
-	Private Sub XSL2SQL(medicament As String, external As String)
+	Private Sub XLS2SQL(medicament As String, external As String)
 		Dim sql2 As String = ""
 		' external goes in unquoted because Swissmedic allowed digits only. E.g. tid 500 gives
 		' "500,'A, B, C',12345)".
