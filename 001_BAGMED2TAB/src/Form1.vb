@@ -113,7 +113,7 @@ Public Class Form1
 		If xlserr = 0 And sqlerr = 0 Then System.IO.File.Delete(errfile)
 	End Sub
 	Private Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-		If e.KeyValue = 112 Then t4f.F1(Me, "", "")
+		If e.KeyCode = Keys.F1 Then t4f.F1(Me, "", "")
 	End Sub
 	Private Function SelectFile(titel As String, datei As String, filter As String) As String
 		Dim FileOpenDialog As New OpenFileDialog

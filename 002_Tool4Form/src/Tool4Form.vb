@@ -440,9 +440,9 @@ Public Class Tool4Form
             Case "chrome", "msedge", "brave"
                 Select Case t
                     Case "#"
-                        param = Chr(34) & "file:///" & pdf & "#page=" & param & Chr(34)
+                        param = ControlChars.Quote & "file:///" & pdf & "#page=" & param & ControlChars.Quote
                     Case "§"
-                        param = Chr(34) & "file:///" & pdf & "#nameddest=" & param & Chr(34)
+                        param = ControlChars.Quote & "file:///" & pdf & "#nameddest=" & param & ControlChars.Quote
                 End Select
         End Select
         Start4Process(frm1, exe4pdf & ".exe", param, False)
