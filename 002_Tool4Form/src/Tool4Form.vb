@@ -200,7 +200,7 @@ Public Class Tool4Form
     Public Sub Text2Form(ByRef frm As Form, ByRef tip As ToolTip)
         '--------------------------------------------------------
         Dim ctl As Control
-        Dim help As String = ""
+        Dim tiptext As String = ""
 
         frm.TopMost = True
         ' KeyPreview lets the form see keys such as F1 before the focused control does.
@@ -209,7 +209,7 @@ Public Class Tool4Form
         Dim txt As String = GetText(GetFormID(frm.Name))
         If txt = "" Then
         Else
-            SplitValue(GetFormID(frm.Name), txt, frm.Text, help)
+            SplitValue(GetFormID(frm.Name), txt, frm.Text, tiptext)
         End If
         Select Case frm.FormBorderStyle
             Case System.Windows.Forms.FormBorderStyle.FixedToolWindow
@@ -264,9 +264,9 @@ Public Class Tool4Form
     Private Sub LoadGridViewHeader(ByRef frm As Form, ByVal grid As DataGridView, ByRef tip As ToolTip)
         '--------------------------------------------------
         Dim t1 As String
-        Dim help As String
+        Dim tiptext As String
         For i As Integer = 0 To grid.Columns.Count - 1
-            help = ""
+            tiptext = ""
             ' Lookup order is "10.dgv1.colName", then by 1-based position "10.dgv1.1", then
             ' "10.colName" without the grid name.
             t1 = GetText(GetFormID(frm.Name) & "." & grid.Name & "." & grid.Columns(i).Name)
@@ -274,13 +274,13 @@ Public Class Tool4Form
             If t1 = "" Then t1 = GetText(GetFormID(frm.Name) & "." & grid.Columns(i).Name)
             If t1 = "" Then
             Else
-                SplitValue(grid.Columns(i).HeaderText, t1, grid.Columns(i).HeaderText, help)
+                SplitValue(grid.Columns(i).HeaderText, t1, grid.Columns(i).HeaderText, tiptext)
             End If
-            If help = "" Then
+            If tiptext = "" Then
             Else
                 If tip Is Nothing Then
                 Else
-                    grid.Columns(i).ToolTipText = help
+                    grid.Columns(i).ToolTipText = tiptext
                 End If
             End If
         Next
@@ -289,15 +289,15 @@ Public Class Tool4Form
     Private Sub LoadListViewHeader(ByRef frm As Form, ByRef list As ListView, ByRef tip As ToolTip)
         '------------------------------------------------------------------------------------------
         Dim t1 As String
-        Dim help As String
+        Dim tiptext As String
         For i As Integer = 0 To list.Columns.Count - 1
-            help = ""
+            tiptext = ""
             t1 = GetText(GetFormID(frm.Name) & "." & list.Name & "." & list.Columns(i).Name, "")
             If t1 = "" Then t1 = GetText(GetFormID(frm.Name) & "." & list.Name & "." & CStr(i + 1), "")
             If t1 = "" Then t1 = GetText(GetFormID(frm.Name) & "." & list.Columns(i).Name, "")
             If t1 = "" Then
             Else
-                SplitValue(list.Columns(i).Text, t1, list.Columns(i).Text, help)
+                SplitValue(list.Columns(i).Text, t1, list.Columns(i).Text, tiptext)
             End If
         Next
     End Sub
@@ -318,12 +318,12 @@ Public Class Tool4Form
 
     Private Sub LoadText(ByRef c As Control, ByRef frm As Form, ByRef tip As ToolTip)
         '--------------------------------------------------------------------------
-        Dim help As String = ""
+        Dim tiptext As String = ""
         Dim txt As String = GetText(GetFormID(frm.Name) & "." & c.Name, "")
 
         Try
             If txt <> "" Then
-                SplitValue(c.Name, txt, c.Text, help)
+                SplitValue(c.Name, txt, c.Text, tiptext)
             ElseIf c.Text Is Nothing Then
             Else
                 ' Without an entry by name, the control's current text is tried as the key, e.g.
@@ -331,14 +331,14 @@ Public Class Tool4Form
                 txt = GetText(GetFormID(frm.Name) & "." & c.Text, "")
                 If txt = "" Then
                 Else
-                    SplitValue(c.Text, txt, c.Text, help)
+                    SplitValue(c.Text, txt, c.Text, tiptext)
                 End If
             End If
-            If help = "" Then
+            If tiptext = "" Then
             Else
                 If tip Is Nothing Then
                 Else
-                    tip.SetToolTip(c, help)
+                    tip.SetToolTip(c, tiptext)
                 End If
             End If
         Catch ex As Exception
@@ -346,9 +346,8 @@ Public Class Tool4Form
     End Sub
 
     ''' <summary>
-    ''' value has the form "text^tooltip^help". The fourth argument receives the tooltip segment,
-    ''' which callers keep in a variable named help. Example: "Print^Prints the list^§3.1" gives
-    ''' text "Print", tip "Prints the list" and help "§3.1".
+    ''' value has the form "text^tooltip^help". The fourth argument receives the tooltip segment.
+    ''' Example: "Print^Prints the list^§3.1" gives text "Print", tip "Prints the list" and help "§3.1".
     ''' </summary>
     Public Shared Sub SplitValue(ByVal id As String, ByVal value As String, ByRef text As String, ByRef tip As String,
                           Optional ByRef help As String = "")
@@ -451,14 +450,14 @@ Public Class Tool4Form
     Private Function GetParam4PDF(ByVal id As String, ByRef type As Char) As String
         '--------------------------------------------------------------------------
         Dim s As String
-        Dim ti As String = ""
-        Dim hp As String = ""
+        Dim txt As String = ""
+        Dim tiptext As String = ""
         type = Chr(0)
         s = GetText(id)
         If s.Length = 0 Then Return s
         ' s goes in as the help output. It comes back as the help segment, or as "0" when there is
         ' none.
-        SplitValue(id, s, ti, hp, s)
+        SplitValue(id, s, txt, tiptext, s)
         If IsNumeric(s) = True Then type = "#" : Return s
         Select Case s.Substring(0, 1)
             Case "§"
