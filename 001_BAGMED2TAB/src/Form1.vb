@@ -70,8 +70,6 @@ Public Class Form1
 	End Sub
 	Private Sub LoadParameter()
 		Dim s1 As String = ""
-		s1 = "de,fr,it"
-		Dim words As String() = s1.Split(New [Char]() {","c})
 		Dim t4p As New Tool4Param.Tool4Param(Application.StartupPath, Application.ProductName)
 		oledb = "Provider=" & t4p.GetParam("oledb", "")
 		s1 = t4p.GetParam("sheet", "")
