@@ -236,26 +236,20 @@ Public Class Form1
 		Return t
 	End Function
 	Private Sub Progress(ByRef pl As Label)
-		Dim pc As Integer = mpbl
 		Dim tl As Integer = pl.Text.Length
-		Dim k As Integer
 		Try
 			mpbn += 1
 			' Clears every mpbl rows or once the text reaches mpbl characters. The first row
 			' clears the designer's full bar.
-			k = mpbn Mod pc
-			If k = 0 Then
-				tl = 1
+			If mpbn Mod mpbl = 0 Then
 				pl.Text = ""
 			Else
-				If tl >= pc Then
-					tl = 1
+				If tl >= mpbl Then
 					pl.Text = ""
 				End If
 			End If
 			pl.Text &= "□"
 		Catch ex As Exception
-		Finally
 		End Try
 		' Repaint now, as the read loop blocks the message loop.
 		pl.Refresh()
